@@ -1,0 +1,77 @@
+Partial Public Class FrmGa
+
+    Public Sub New()
+        MyBase.New()
+
+        '该调用是 Windows 窗体设计器所必需的。
+        InitializeComponent()
+
+        '在 InitializeComponent() 调用之后添加任何初始化
+    End Sub
+
+    Private sMain As clsMain
+
+    ''' <summary>
+    ''' Reads mCurEmail, mCurLxrID, mCurLxrSur, mCurLxrNa and CurUserInfo with no Nothing checks, so
+    ''' they must be set before this control loads.
+    ''' </summary>
+    Private Sub FrmGa_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        sMain = New clsMain()
+        sMain.HostControl = Me.EditPanel
+        sMain.mTableName = "crm_ga" '获取表的信息,转入到sMain类内部
+        ' Runs after HostControl and mTableName are set, because the mSetValue calls below fill
+        ' the components it adds.
+        sMain.mCreateMain()
+        ''''''''''''''''''''''''''''''获取类中动态添加的组件的初始值''''''''''''''''''''''''''''''''
+        sMain.mSetValue("crm_origin", "web")
+        sMain.mSetValue("crm_lxrid", mCurLxrID)
+        sMain.mSetValue("crm_subject", mCurEmail.Subject)
+        ' Surname and given name are joined with no separator.
+        sMain.mSetValue("crm_name", mCurLxrSur & mCurLxrNa)
+        sMain.mSetValue("crm_description", mCurEmail.Body)
+        sMain.mSetValue("crm_holder", CurUserInfo.userInfo.userFullName)
+        sMain.mSetValue("crm_sryid", CurUserInfo.userInfo.userID)
+
+    End Sub
+
+    Private Sub btnCreateGa_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateGa.Click
+        Dim vRet As String = ""
+        Dim sNcb As webref1.SaveResult() = Me.sMain.mSave(vRet)
+        ' Server results are shown only when mSave leaves vRet empty. If mSave returns Nothing
+        ' with an empty vRet, nothing is shown.
+        If Not sNcb Is Nothing AndAlso vRet = "" Then
+            Dim sNcb1 As webref1.SaveResult
+            For Each sNcb1 In sNcb
+                If sNcb1.success Then
+                    ' Text is appended to the label's existing text, so repeated clicks add to
+                    ' earlier messages.
+                    errtip.Text = errtip.Text & "远程更新成功!!"
+                    ' The cast requires the parent form to be FrmInput.
+                    CType(Me.ParentForm, FrmInput).mClose()
+                Else
+                    errtip.Text = errtip.Text & "远程更新失败!!!"
+                    If Not sNcb1.errors Is Nothing Then
+                        errtip.Text = errtip.Text & "错误原因:"
+                        Dim ssNcb As webref1.Errors
+                        For Each ssNcb In sNcb1.errors
+                            errtip.Text = errtip.Text & ssNcb.message
+                        Next
+                    End If
+                End If
+
+            Next
+        Else
+            If Not vRet = "" Then
+                MessageBox.Show("输入数据不合理！！" & vbCrLf & vRet, "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
+
+        End If
+
+
+    End Sub
+
+
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        CType(Me.ParentForm, FrmInput).mClose()
+    End Sub
+End Class

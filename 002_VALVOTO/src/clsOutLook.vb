@@ -1,0 +1,37 @@
+Imports System
+Imports Microsoft.Office.Interop.Outlook
+Imports [Office] = Microsoft.Office.Core
+Imports Crm_Ixlavel.DataAccess.mString
+Public Class clsOutLook
+    Public Sub New()
+        MyBase.New()
+    End Sub
+    ''' <summary>
+    ''' 获取联系人
+    ''' </summary>
+    ''' <param name="oApp">OUTLOOK APPLICATION</param>
+    ''' <param name="sEmail">联系人邮箱地址</param>
+    ''' <remarks></remarks>
+    Public Shared Sub mGetContact(ByRef oApp As Microsoft.Office.Interop.Outlook.Application, ByVal sEmail As String)
+        Dim onamespace As Microsoft.Office.Interop.Outlook.NameSpace
+        Dim oFolder As MAPIFolder
+        Dim oItems As Items
+        Dim oConcat As ContactItem
+        onamespace = oApp.GetNamespace("MAPI")
+        oFolder = onamespace.GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderContacts)
+        oItems = oFolder.Items
+        oConcat = oItems.GetFirst
+        Do Until oConcat Is Nothing
+            ' Only the given address is trimmed and lower-cased. Contact addresses are compared as
+            ' stored, so one with capital letters does not match.
+            If mTrim(sEmail).ToLower = oConcat.Email1Address Or _
+            mTrim(sEmail).ToLower = oConcat.Email2Address Or _
+            mTrim(sEmail).ToLower = oConcat.Email3Address Then
+                mCurOct = oConcat
+                Exit Do
+            End If
+            oConcat = oItems.GetNext
+        Loop
+        oItems = Nothing
+    End Sub
+End Class
