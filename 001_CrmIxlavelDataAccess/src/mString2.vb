@@ -146,6 +146,7 @@ Public Class mString2
                 c = 1
             End If
         End While
+        mFindString = mFindString + InputString
     End Function
     ''获取所有满足条件的中间字符串
     Public Shared Function mGetMidStr(ByVal InputString As String, ByVal StartString As String, ByVal EndString As String, Optional ByVal isFilter As Boolean = 1) As String
