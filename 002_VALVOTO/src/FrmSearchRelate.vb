@@ -130,7 +130,7 @@ Public Class FrmSearchRelate
                         Case "crm_lxr,crm_holder", "crm_ga,crm_holder"
                             ReDim mrefield(1)
                             ReDim mrevalue(1)
-                            mrefield(0) = "crm_syrID"
+                            mrefield(0) = "crm_sryid"
                             mrevalue(0) = mcurID
                             mrefield(1) = "crm_holder"
                             mrevalue(1) = mTrim(arow("crm_qm"))

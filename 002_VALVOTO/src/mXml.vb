@@ -104,16 +104,28 @@ Public Class mXml
 
         For Each dItem In InitXml
             dom = mCreateItem(doc, dItem)
+            doc.DocumentElement.AppendChild(dom)
         Next
         doc.Save(writer)
+        writer.Close()
     End Sub
     Public Function mReadXml(ByVal DataType As String) As mXmlItem()
-        Dim doc As System.Xml.XmlDocument
+        Dim doc As New System.Xml.XmlDocument
 
-        doc.LoadXml(DataType & ".xml")
+        doc.Load(DataType & ".xml")
         Dim rootNode As System.Xml.XmlNode
         rootNode = doc.DocumentElement
         Dim list1 As System.Xml.XmlNodeList = rootNode.SelectNodes("/root/relatedLists")
+        Dim mItems(list1.Count - 1) As mXmlItem
+        For i As Integer = 0 To list1.Count - 1
+            mItems(i).mItemName = list1(i).Name
+            ReDim mItems(i).mitemArray(list1(i).Attributes.Count - 1)
+            For j As Integer = 0 To list1(i).Attributes.Count - 1
+                mItems(i).mitemArray(j).mName = list1(i).Attributes(j).Name
+                mItems(i).mitemArray(j).mValue = list1(i).Attributes(j).Value
+            Next
+        Next
+        Return mItems
     End Function
 
     Public Shared Sub WriteXmlToFile(ByVal Ds As DataSet, ByVal TableName As String)
