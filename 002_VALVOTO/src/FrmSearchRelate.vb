@@ -164,11 +164,11 @@ Public Class FrmSearchRelate
                 End If
             Next
         End If
-        Me.Dispose()
+        Me.Close()
 
     End Sub
 
     Private Sub btnCanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCanel.Click
-        Me.Dispose()
+        Me.Close()
     End Sub
 End Class

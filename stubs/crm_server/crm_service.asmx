@@ -1,0 +1,1 @@
+<%@ WebService Class="CrmServer.Crm_Service" %>
