@@ -22,7 +22,7 @@ Public Class mXml
         w.WriteComment("Array to Base64 XML")
         w.WriteStartElement("array")
         w.WriteAttributeString _
-         ("xmlns", "x", "", "sample:msdn-mag")
+         ("xmlns", "x", "http://www.w3.org/2000/xmlns/", "sample:msdn-mag")
 
         ' loop through string array
         Dim s As String
