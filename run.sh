@@ -17,7 +17,8 @@ setup() {
   if [ -n "$pkgs" ]; then apt-get update && DEBIAN_FRONTEND=noninteractive apt-get install -y $pkgs; fi
   grep -q "www.crm-host.example" /etc/hosts || echo "127.0.0.1 www.crm-host.example" >> /etc/hosts
   if [ -z "$DISPLAY" ]; then
-    [ -e /tmp/.X99-lock ] || { Xvfb :99 -screen 0 1024x768x24 & PIDS="$PIDS $!"; sleep 1; }
+    Xvfb :99 -screen 0 1024x768x24 2>/dev/null & PIDS="$PIDS $!"  # when :99 already runs, this one stops and that one serves
+    sleep 1
     export DISPLAY=:99
   fi
   dotnet build Crm.slnx -nologo -v q
