@@ -40,7 +40,7 @@ case "$1" in
     setup
     serve / 001_CrmIxlavelDataAccess/example 8080
     serve /crm_server stubs/crm_server 80
-    dotnet test tests/Tests.vbproj --no-build -nologo
+    dotnet test Crm.slnx --no-build -nologo
     ;;
   example)
     setup

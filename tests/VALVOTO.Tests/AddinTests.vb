@@ -191,10 +191,11 @@ Public Class AddinTests
                            CType(f.Controls(0), FrmGa).btnCreateGa.PerformClick()
                            Assert.False(f.Visible)
                        End Sub)
+        Dim contact As DataRow = Row("select * from crm_lxr where id=1")
         Dim r As DataRow = Row("select * from crm_ga where crm_lxrid=1 order by id desc")
         Assert.Equal("产品报价咨询", r("crm_subject"))
         Assert.Equal("请发一份报价。", r("crm_description"))
-        Assert.Equal("张伟", r("crm_name"))
+        Assert.Equal(contact("crm_surname") & contact("crm_name"), r("crm_name"))
         Assert.Equal("王经理", r("crm_holder"))
         Assert.Equal("web", r("crm_origin"))
     End Sub

@@ -27,7 +27,7 @@ Public Class DataAccessTests
         End Using
         Dim web As New WebClient
         Assert.Equal("saved t1", System.Text.Encoding.UTF8.GetString(web.UploadData(Site & "?do=upload&id=t1", ms.ToArray())))
-        Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../001_CrmIxlavelDataAccess/example/data/images/")
+        Dim folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../001_CrmIxlavelDataAccess/example/data/images/")
         Using full As Image = Image.FromFile(folder & "t1.jpg"), small As Image = Image.FromFile(folder & "small/t1.jpg")
             Assert.Equal(New Size(80, 40), full.Size)
             Assert.Equal(New Size(40, 20), small.Size)
