@@ -79,8 +79,7 @@ Imports System.Windows.Forms
 
     End Sub
     ''' <summary>
-    ''' Uses only the first selected item. The input form opens even when nothing new was picked, so
-    ''' mCurEmail may still hold an earlier mail.
+    ''' Uses only the first selected item.
     ''' </summary>
     Private Sub MenuItem1_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles MenuItem1.Click
         If Not mCheckOnline() Then
@@ -97,12 +96,11 @@ Imports System.Windows.Forms
                 ' sets it only on a match.
                 mCurOct = Nothing
                 clsOutLook.mGetContact(Me.ThisApplication, mCurEmail.SenderEmailAddress)
+                Dim frmNew1 As New FrmInput             '创建一个form实例'
+                frmNew1.ShowDialog()                   '显示窗体'
+                frmNew1 = Nothing                      '删除对象'
             End If
         End If
-
-        Dim frmNew1 As New FrmInput             '创建一个form实例'
-        frmNew1.ShowDialog()                   '显示窗体'
-        frmNew1 = Nothing                      '删除对象'
 
     End Sub
     ''' <summary>

@@ -6,7 +6,7 @@ Partial Class FrmInput
         '
         'FrmInput
         '
-        Me.ClientSize = New System.Drawing.Size(536, 360)
+        Me.ClientSize = New System.Drawing.Size(536, 432)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False

@@ -27,7 +27,6 @@ Public Class FrmInput
             Me.Controls.Remove(mPanel)
         End If
         mPanel = mNew
-        Me.ClientSize = mPanel.Size
         mPanel.Dock = DockStyle.Fill
         Me.Controls.Add(mPanel)
     End Sub

@@ -22,11 +22,9 @@ Public Class clsOutLook
         oItems = oFolder.Items
         oConcat = oItems.GetFirst
         Do Until oConcat Is Nothing
-            ' Only the given address is trimmed and lower-cased. Contact addresses are compared as
-            ' stored, so one with capital letters does not match.
-            If mTrim(sEmail).ToLower = oConcat.Email1Address Or _
-            mTrim(sEmail).ToLower = oConcat.Email2Address Or _
-            mTrim(sEmail).ToLower = oConcat.Email3Address Then
+            If mTrim(sEmail).ToLower = LCase(oConcat.Email1Address) Or _
+            mTrim(sEmail).ToLower = LCase(oConcat.Email2Address) Or _
+            mTrim(sEmail).ToLower = LCase(oConcat.Email3Address) Then
                 mCurOct = oConcat
                 Exit Do
             End If

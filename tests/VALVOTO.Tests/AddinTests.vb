@@ -263,10 +263,13 @@ Public Class AddinTests
     End Sub
 
     <Fact> Public Sub GetContact_TakesTheFirstContactWithTheTrimmedLowerCasedAddress()
-        mStore.Contacts = {New ContactItem With {.Email1Address = "a@x.cn"}, New ContactItem With {.Email2Address = "li@x.cn"}, New ContactItem With {.Email3Address = "li@x.cn"}}
+        mStore.Contacts = {New ContactItem With {.Email1Address = "a@x.cn"}, New ContactItem With {.Email2Address = "li@x.cn"}, New ContactItem With {.Email3Address = "li@x.cn"}, New ContactItem With {.Email1Address = "Zhao.Lei@Corp.com"}}
         Dim app As New Microsoft.Office.Interop.Outlook.Application(mStore)
         clsOutLook.mGetContact(app, "  LI@X.cn ")
         Assert.Same(mStore.Contacts(1), GlobalFunction.mCurOct)
+        GlobalFunction.mCurOct = Nothing
+        clsOutLook.mGetContact(app, "Zhao.Lei@Corp.com")
+        Assert.Same(mStore.Contacts(3), GlobalFunction.mCurOct)
         GlobalFunction.mCurOct = Nothing
         clsOutLook.mGetContact(app, "nobody@x.cn")
         Assert.Null(GlobalFunction.mCurOct)
