@@ -17,15 +17,15 @@ Public Class ValidateCode
         Dim OBmp As New Bitmap(W, H)
         Dim G As Graphics = Graphics.FromImage(OBmp)
 
-        G.DrawString(VNum, T, SBs, New PointF(2, 4))
         G.FillRectangle(LGB, 0, 0, 120, 30)
+        G.DrawString(VNum, T, SBs, New PointF(2, 4))
 
 
         Dim OMs2 As New MemoryStream
         OBmp.Save(OMs2, Drawing.Imaging.ImageFormat.Png)
 
         HttpContext.Current.Response.ClearContent()
-        HttpContext.Current.Response.ContentType = "image/jpeg"
+        HttpContext.Current.Response.ContentType = "image/png"
 
         HttpContext.Current.Response.BinaryWrite(OMs2.ToArray)
         G.Dispose()

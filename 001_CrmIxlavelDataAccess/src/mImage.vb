@@ -3,12 +3,14 @@ Imports System.IO
 Imports System.Web
 Public Class mImage
     Private Function createThumnail(ByVal ImageStream As Stream, ByVal tWidth As Double, ByVal tHeight As Double) As Stream
+        ImageStream.Position = 0
         Dim bitSource As System.Drawing.Image = System.Drawing.Image.FromStream(ImageStream)
         Dim bitTarget As New Bitmap(bitSource, CType(tWidth, Integer), CType(tHeight, Integer))
         Dim _Stream As MemoryStream = New MemoryStream
         bitTarget.Save(_Stream, Drawing.Imaging.ImageFormat.Jpeg)
         bitSource.Dispose()
         bitTarget.Dispose()
+        _Stream.Position = 0
         Return _Stream
     End Function
     Public Shared Sub mShowImage(ByVal mId As String, ByRef errmsg As String, ByVal mFs As String)
@@ -24,7 +26,7 @@ Public Class mImage
         bitTarget.Dispose()
         With HttpContext.Current
             .Response.ClearContent()
-            .Response.ContentType = "image/jpeg"
+            .Response.ContentType = "image/png"
             .Response.BinaryWrite(mStream.ToArray)
             .Response.End()
         End With
@@ -44,10 +46,12 @@ Public Class mImage
         Dim mThumb As Stream
         Try
             mThumb = Me.createThumnail(mStream, w, h)
+            bitTarget.Dispose()
             bitTarget = New Bitmap(mThumb)
             bitTarget.Save(mPath)
 
             mThumb = Me.createThumnail(mStream, w / 2, h / 2)
+            bitTarget.Dispose()
             bitTarget = New Bitmap(mThumb)
             bitTarget.Save(mPath1)
         Catch ex As Exception

@@ -112,7 +112,7 @@ Public Class mString
             mBytes = mSha.ComputeHash(System.Text.Encoding.Unicode.GetBytes(mStr))
             mStr = "0x"
             For i = 0 To mBytes.Length - 1
-                mStr = mStr & Hex(mBytes(i))
+                mStr = mStr & mBytes(i).ToString("X2")
             Next
             mCode = mStr
         Catch ex As Exception
@@ -122,7 +122,7 @@ Public Class mString
 
     ''将字符串加邮件链接
     Public Shared Function mEmail(ByVal mvalue As Object) As String
-        mvalue = mTrim(mvalue)
+        mvalue = System.Net.WebUtility.HtmlEncode(mTrim(mvalue))
         If mvalue <> "" Then
             mEmail = "<a href='mailto:" & mvalue & "'>" & mvalue & "</a>"
         Else
@@ -130,11 +130,15 @@ Public Class mString
         End If
     End Function
 
-    ''将字符串加条超链
+    ''将字符串加条超链(只链接http、https、ftp、mailto和相对地址,其他只显示文字)
     Public Shared Function mHref(ByVal mvalue As Object) As String
-        mvalue = mTrim(mvalue)
+        mvalue = System.Net.WebUtility.HtmlEncode(mTrim(mvalue))
         If mvalue <> "" Then
-            mHref = "<a href='" & mvalue & "' target='_blank'>" & mvalue & "</a>"
+            If System.Text.RegularExpressions.Regex.IsMatch(mvalue, "^((https?|ftp|mailto):|[^:/?#]*([/?#]|$))", System.Text.RegularExpressions.RegexOptions.IgnoreCase) Then
+                mHref = "<a href='" & mvalue & "' target='_blank'>" & mvalue & "</a>"
+            Else
+                mHref = mvalue
+            End If
         Else
             mHref = ""
         End If

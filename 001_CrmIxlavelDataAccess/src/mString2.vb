@@ -127,7 +127,7 @@ Public Class mString2
     ''查找入法
     Public Shared Function mFindString(ByVal InputString As String, ByVal MatchString As String, ByVal InsertString As String, ByVal intCount As Integer) As String
         Dim m As Integer 'MatchString出现次数
-        Dim c As Integer = 1
+        Dim c As Integer = 0
         m = 0
         While 1
             c = InputString.IndexOf(MatchString, c)
@@ -143,7 +143,7 @@ Public Class mString2
                     Exit While
                 End If
                 m = 0
-                c = 1
+                c = 0
             End If
         End While
         mFindString = mFindString + InputString

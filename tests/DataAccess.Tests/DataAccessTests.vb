@@ -17,6 +17,16 @@ Public Class DataAccessTests
         Using img As Image = Image.FromStream(New MemoryStream(data))
             Assert.Equal(Imaging.ImageFormat.Png.Guid, img.RawFormat.Guid)
             Assert.Equal(4 * 18, img.Width)
+            ' The code is drawn over the background, so its strokes stay plain red across the image.
+            Dim bmp As New Bitmap(img)
+            Dim red As Integer = 0
+            For x As Integer = 24 To bmp.Width - 1
+                For y As Integer = 0 To bmp.Height - 1
+                    Dim c As Color = bmp.GetPixel(x, y)
+                    If c.R > 240 AndAlso c.G < 40 AndAlso c.B < 40 Then red += 1
+                Next
+            Next
+            Assert.True(red > 0)
         End Using
     End Sub
 
@@ -49,12 +59,14 @@ Public Class DataAccessTests
         Assert.Equal("<a href='mailto:a@b.cn'>a@b.cn</a>", mString.mEmail("a@b.cn"))
         Assert.Equal("", mString.mEmail(Nothing))
         Assert.Equal("<a href='http://x.cn' target='_blank'>http://x.cn</a>", mString.mHref("http://x.cn"))
+        Assert.Equal("<a href='http://x.cn/?a=1&amp;b=2' target='_blank'>http://x.cn/?a=1&amp;b=2</a>", mString.mHref("http://x.cn/?a=1&b=2"))
+        Assert.Equal("<a href='mailto:a&amp;b@x.cn'>a&amp;b@x.cn</a>", mString.mEmail("a&b@x.cn"))
         Assert.Equal("是", mString.mCheck(1))
         Assert.Equal("否", mString.mCheck("0"))
         Assert.Equal("", mString.mIntview("0"))
         Assert.Equal("12", mString.mIntview("12"))
         Assert.Equal("03,12", mString.mLoc(3, 12))
-        Assert.Equal("0x" & String.Concat(System.Security.Cryptography.SHA1.Create().ComputeHash(System.Text.Encoding.Unicode.GetBytes("abc")).Select(Function(b) Hex(b))), mString.mCode(" ab'c"))
+        Assert.Equal("0x" & String.Concat(System.Security.Cryptography.SHA1.Create().ComputeHash(System.Text.Encoding.Unicode.GetBytes("abc")).Select(Function(b) b.ToString("X2"))), mString.mCode(" ab'c"))
     End Sub
 
     <Fact> Public Sub L4_InputChecks()
@@ -100,6 +112,7 @@ Public Class DataAccessTests
         Assert.Equal("a]-b", mString2.mClearString("a[x]-b", "[", "]", ""))
         Assert.Equal("a,b,|c,d", mString2.mFindString("a,b,c,d", ",", "|", 2))
         Assert.Equal("abc", mString2.mFindString("abc", ",", "|", 2))
+        Assert.Equal("a,|,|b", mString2.mFindString("a,,b", ",", "|", 1))
         Dim parts() As String = mString2.mSplit("abcdefg", 3)
         Assert.True(parts.Length > 1)
         Assert.Equal("abcdefg", String.Concat(parts))
