@@ -58,6 +58,11 @@ Imports System.Windows.Forms
     ''' keeps the send item disabled until then.
     ''' </summary>
     Dim mIsPass As Boolean
+    ''' <summary>
+    ''' Set once the offline message has been shown, so activations do not show it again until the
+    ''' server has been reachable.
+    ''' </summary>
+    Dim mIsOffline As Boolean
 
 
     ''' <summary>
@@ -215,7 +220,12 @@ Imports System.Windows.Forms
         ' Assigning this hooks Activate, which calls this method again on each activation.
         ThisExplorer = ThisApplication.ActiveExplorer
         If Not mCheckOnline() Then
-            MessageBox.Show("不能连接上服务器,请检查您的网络是否连接上Internet", "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If Not mIsOffline Then
+                mIsOffline = True
+                MessageBox.Show("不能连接上服务器,请检查您的网络是否连接上Internet", "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
+        Else
+            mIsOffline = False
         End If
     End Sub
 
@@ -266,7 +276,8 @@ Imports System.Windows.Forms
     End Function
 
     ''' <summary>
-    ''' Fires on every activation, so the menu is rebuilt and the online check repeats each time.
+    ''' Fires on every activation, so the menu is rebuilt and the online check repeats each time; its
+    ''' message shows once for each time the server becomes unreachable.
     ''' </summary>
     Private Sub ThisExplorer_Activate() Handles ThisExplorer.Activate
         mCreateMenu()

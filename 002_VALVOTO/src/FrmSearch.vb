@@ -22,8 +22,10 @@ Public Class FrmSearch
 
     Private Sub SearchData()
         '按Email查询符合的记录
-        GlobalFunction.searchds.Clear()
-        GlobalFunction.searchds = Nothing
+        If Not IsNothing(GlobalFunction.searchds) Then
+            GlobalFunction.searchds.Clear()
+            GlobalFunction.searchds = Nothing
+        End If
         Dim mstr As String
         mstr = mSelectStr
         ' Quotes are doubled so an address containing ' stays inside the SQL literal. mSelectStr
@@ -32,10 +34,12 @@ Public Class FrmSearch
         '通过WEBSERVICE获得符合条件的联系人
         GlobalFunction.searchds = GlobalFunction.ws.query(mstr)
 
-        DataGrid1.DataSource = GlobalFunction.searchds
-        ' Must match the table name "result" that the table style in FillData maps to.
-        DataGrid1.DataMember = "result"
-        '判断是否有符合条件的记录
+        ' Must match the table name "result" that the table style in FillData maps to. Source and
+        ' member are set in one call, so the grid keeps that style's columns when a search runs again.
+        DataGrid1.SetDataBinding(GlobalFunction.searchds, "result")
+        '判断是否有符合条件的记录,没有则只能创建新联系人
+        btnCreate.Text = "创建新联系人"
+        btnNext.Enabled = False
         If Not IsNothing(GlobalFunction.searchds) Then
             If GlobalFunction.searchds.Tables("result").Rows.Count > 0 Then
                 '有符合条件的记录,则"在选中的联系人上创建客户反馈"按钮使用,联系人也可以编辑

@@ -23,18 +23,22 @@ Public Class FrmSearchRelate
 #End Region
     Private Sub SearchData()
 
-        searchds.Clear()
-        searchds = Nothing
+        If searchds Is Nothing = False Then
+            searchds.Clear()
+            searchds = Nothing
+        End If
         Dim sql As String = mSelectStr
         Dim i As Integer
         Dim whrstr As String
         If mTrim(txtKey.Text) <> "" Then
             whrstr = " ( 1=0 "
 
-            For i = 0 To fieldstr.Length - 1
-                whrstr = whrstr & " or " & fieldstr(i) & " like '%" & Replace(mTrim(txtKey.Text), "'", "''") & "%'"
+            If IsNothing(fieldstr) = False Then
+                For i = 0 To fieldstr.Length - 1
+                    whrstr = whrstr & " or " & fieldstr(i) & " like '%" & Replace(mTrim(txtKey.Text), "'", "''") & "%'"
 
-            Next
+                Next
+            End If
             whrstr = whrstr & ")"
 
         End If
@@ -46,8 +50,7 @@ Public Class FrmSearchRelate
             sql = sql & " and " & whrstr
         End If
         searchds = ws.query(sql)
-        DataGrid1.DataSource = searchds
-        DataGrid1.DataMember = "result"
+        DataGrid1.SetDataBinding(searchds, "result")
 
 
     End Sub
@@ -116,7 +119,7 @@ Public Class FrmSearchRelate
         Dim arow As DataRow
         Dim calling As String
 
-        If IsNothing(searchds) = False Then
+        If IsNothing(searchds) = False AndAlso DataGrid1.CurrentRowIndex >= 0 Then
             currowcount = DataGrid1.CurrentRowIndex
             mcurID = mTrim(DataGrid1.Item(currowcount, 0))
             mrefield = Nothing

@@ -66,7 +66,7 @@ Public Class clsMain
                             Return "0"
                         End If
                     Case "combo"
-                        Return mString.mTrim(CType(mc.mcontrol, ComboBox).SelectedItem.ToString)
+                        Return mString.mTrim(CType(mc.mcontrol, ComboBox).SelectedItem)
                 End Select
                 Exit For
             End If
@@ -153,6 +153,7 @@ Public Class clsMain
         End If
         GlobalFunction.mrefield = Nothing
         GlobalFunction.mrevalue = Nothing
+        mf.Dispose()
         mf = Nothing
 
     End Sub
@@ -379,9 +380,7 @@ Public Class clsMain
             For Each dr In dt.Rows
                 If dr("id") = mUpdateID Then
                     For Each mz In mzdA
-                        If mz.updateable Then
-                            mSetValue(mz.nameField, mString.mTrim(dr(mz.nameField)))
-                        End If
+                        mSetValue(mz.nameField, mString.mTrim(dr(mz.nameField)))
 
 
                     Next
@@ -430,7 +429,7 @@ Public Class clsMain
                             End If
                         Case "email"
                             If mString.mTrim(mGetValue(mz2.mid)) <> "" Then
-                                If Not System.Text.RegularExpressions.Regex.IsMatch(mString.mTrim(mGetValue(mz2.mid)), "\w+([-+.]\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*") Then
+                                If Not System.Text.RegularExpressions.Regex.IsMatch(mString.mTrim(mGetValue(mz2.mid)), "^\w+([-+.]\w+)*@\w+([-.]\w+)*\.\w+([-.]\w+)*$") Then
                                     mz2.merr.Text = "电子邮件格式不对,请输入(yourname@youremail.com)"
                                     errmsg = errmsg & mz2.mlb & ":电子邮件格式不对,请输入(yourname@youremail.com)" & ChrW(13) & ChrW(10)
                                     r = False
@@ -438,7 +437,7 @@ Public Class clsMain
                             End If
                         Case "weburl"
                             If mString.mTrim(mGetValue(mz2.mid)) <> "" Then
-                                If Not System.Text.RegularExpressions.Regex.IsMatch(mString.mTrim(mGetValue(mz2.mid)), "http://([\w-]+\.)+[\w-]+(/[\w- ./?%&amp;=]*)?") Then
+                                If Not System.Text.RegularExpressions.Regex.IsMatch(mString.mTrim(mGetValue(mz2.mid)), "^http://([\w-]+\.)+[\w-]+(/[\w- ./?%&amp;=]*)?$") Then
                                     mz2.merr.Text = "URL格式不对,请输入(http://www.yourweb.com)"
                                     errmsg = errmsg & mz2.mlb & ":URL格式不对,请输入(http://www.yourweb.com)" & ChrW(13) & ChrW(10)
                                     r = False

@@ -58,9 +58,13 @@ Public Class mXml
                 Dim str As String
                 Dim i As Integer
 
-                ' read element bytes into array
-                i = r.ReadBase64(byteStr, 0, 1000)
-                str = System.Text.Encoding.Unicode.GetString(byteStr, 0, i)
+                ' read element bytes into array, 1000 at a time
+                Dim bytes As New System.IO.MemoryStream
+                Do
+                    i = r.ReadBase64(byteStr, 0, 1000)
+                    bytes.Write(byteStr, 0, i)
+                Loop While i > 0
+                str = System.Text.Encoding.Unicode.GetString(bytes.ToArray)
 
                 ' add string to array
                 If a Is Nothing Then
@@ -140,8 +144,8 @@ Public Class mXml
 
     Public Shared Function ReadXmlToDataSet(ByVal TableName As String) As DataSet
         Dim filename As String = VB6.GetPath & "\" & TableName & ".xml"
+        Dim fs As System.IO.FileStream
         Try
-            Dim fs As System.IO.FileStream
             Dim reader As XmlTextReader
             Dim newDs As New DataSet(TableName)
             fs = New System.IO.FileStream(filename, System.IO.FileMode.Open)
@@ -151,6 +155,7 @@ Public Class mXml
             reader.Close()
             Return newDs
         Catch ex As Exception
+            If Not fs Is Nothing Then fs.Close()
             Return Nothing
         End Try
     End Function

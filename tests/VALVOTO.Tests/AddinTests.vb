@@ -36,6 +36,10 @@ Public Class AddinTests
         Return mApp
     End Function
 
+    Private Sub Activate()
+        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mApp.ActiveExplorer.Window, {EventArgs.Empty})
+    End Sub
+
     Private Function Bar() As CommandBar
         Return mApp.ActiveExplorer.CommandBars.Item("Menu Bar")
     End Function
@@ -96,7 +100,7 @@ Public Class AddinTests
         Assert.False(MenuItem(2).Enabled)
         ' A popup left over under the same caption goes too.
         Bar().Controls.Add(MsoControlType.msoControlPopup).Caption = "远程数据管理"
-        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(mApp.ActiveExplorer.Window, {EventArgs.Empty})
+        Activate()
         Assert.Single(Popups())
         Assert.False(MenuItem(2).Enabled)
         mAddin.OnDisconnection(ext_DisconnectMode.ext_dm_UserClosed, New Object() {})
@@ -104,15 +108,17 @@ Public Class AddinTests
         Assert.Empty(Popups())
     End Sub
 
-    <Fact> Public Sub A1_UnresolvableServerIsReported()
+    <Fact> Public Sub A1_UnresolvableServerIsReportedOnce()
         GlobalFunction.mServerName = "crm-host.invalid"
         Dim text As String = Nothing
         Dim u As Ui = Ui.Answer(Sub(f)
                                     text = Ui.MessageText(f)
                                     f.Close()
-                                End Sub)
+                                End Sub, Sub(f) f.Close())
         Start()
-        u.Check()
+        ' Closing the message activates the explorer again, which must not show it again.
+        Activate()
+        u.Check(1)
         Assert.StartsWith("不能连接上服务器", text)
     End Sub
 
@@ -143,6 +149,15 @@ Public Class AddinTests
                            Assert.Equal(1, GlobalFunction.searchds.Tables("result").Rows.Count)
                            Assert.Equal("编辑联系人", s.btnCreate.Text)
                            Assert.True(s.btnNext.Enabled)
+                           ' The last query answered nothing; a search for an unknown address then
+                           ' leaves only a new contact to create.
+                           GlobalFunction.searchds = Nothing
+                           s.txtEmail.Text = "nobody@example.com"
+                           Search(f)
+                           Assert.Equal(0, GlobalFunction.searchds.Tables("result").Rows.Count)
+                           Assert.Equal(5, s.DataGrid1.TableStyles(0).GridColumnStyles.Count)
+                           Assert.Equal("创建新联系人", s.btnCreate.Text)
+                           Assert.False(s.btnNext.Enabled)
                            s.Button3.PerformClick()
                        End Sub)
         Assert.Same(mStore.Mails(0), GlobalFunction.mCurEmail)
@@ -218,8 +233,9 @@ Public Class AddinTests
         Dim m As New clsMain With {.HostControl = host, .mTableName = "crm_lxr"}
         m.mCreateMain()
         m.mSetValue("crm_sryid", "1")
-        Dim u As Ui = Ui.Answer(Pick("chen"), Pick("东方"))
-        For Each field As String In {"crm_holder", "crm_account"}
+        ' 选择 before any search picks nothing.
+        Dim u As Ui = Ui.Answer(Pick("chen"), Pick("东方"), Sub(f) CType(f, FrmSearchRelate).BtnSelect.PerformClick())
+        For Each field As String In {"crm_holder", "crm_account", "crm_zhushushangsi"}
             host.Controls.OfType(Of Button)().First(Function(b) CStr(b.Tag) = field).PerformClick()
         Next
         u.Check()
@@ -228,6 +244,7 @@ Public Class AddinTests
         Assert.Equal("陈销售", m.mGetValue("crm_holder"))
         Assert.Equal("2", m.mGetValue("crm_accountid"))
         Assert.Equal("上海东方贸易公司", m.mGetValue("crm_account"))
+        Assert.True(m.mGetValue("crm_zhushushangsi") = "")
     End Sub
 
     Private Shared Function Field(ByVal i As Integer, ByVal type As String, Optional ByVal must As String = "0") As webref1.Field
@@ -238,7 +255,7 @@ Public Class AddinTests
 
     <Fact> Public Sub ClsMain_ChecksEachFieldTypeBeforeSaving()
         GlobalFunction.lxrtab = New webref1.DescribeSObjectResult With {.name = "crm_nosuchtable",
-            .fields = {Field(1, "文本", "1"), Field(2, "整数"), Field(3, "数字"), Field(4, "电子邮件"), Field(5, "URL"), Field(6, "时间")}}
+            .fields = {Field(1, "文本", "1"), Field(2, "整数"), Field(3, "数字"), Field(4, "电子邮件"), Field(5, "URL"), Field(6, "时间"), Field(7, "选项列表")}}
         Dim m As New clsMain With {.HostControl = New Panel, .mTableName = "crm_lxr"}
         m.mCreateMain()
         Dim values() As String = {"", "1x", "x", "a@", "www.a.cn", "noon"}
@@ -250,7 +267,7 @@ Public Class AddinTests
         For Each message As String In {"f1:必添", "f2:整数格式不对", "f3:数字格式不对", "f4:电子邮件格式不对", "f5:URL格式不对", "f6:时间格式不对"}
             Assert.Contains(message, err)
         Next
-        ' Good values pass the checks and are sent; the server answers with the database's error.
+        ' Good values pass the checks and are sent, the empty pick list as ""; the server answers with the database's error.
         values = {"x", "15", "1.5", "a@b.cn", "http://www.a.cn", "01:02:03"}
         For i As Integer = 1 To 6
             m.mSetValue("f" & i, values(i - 1))
@@ -288,8 +305,9 @@ Public Class AddinTests
     <Fact> Public Sub A7_XmlFilesRoundTrip()
         Dim d As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(d)
-        mXml.CreateOutput({"联系人", "a b"}, d & "array.xml")
-        Assert.Equal({"联系人", "a b"}, mXml.ReadXml(d & "array.xml"))
+        Dim longText As String = New String("长"c, 600)
+        mXml.CreateOutput({"联系人", "a b", longText}, d & "array.xml")
+        Assert.Equal({"联系人", "a b", longText}, mXml.ReadXml(d & "array.xml"))
 
         Dim x As New mXml
         x.mCreateXml(d & "list", {XmlItem("relatedLists", "table", "crm_lxr", "field", "crm_name"), XmlItem("other", "k", "v"), XmlItem("relatedLists", "table", "crm_ga")})

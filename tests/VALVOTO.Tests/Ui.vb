@@ -18,10 +18,10 @@ Friend Class Ui
         Return u
     End Function
 
-    Public Sub Check()
+    Public Sub Check(Optional ByVal left As Integer = 0)
         mTimer.Stop()
         If mError IsNot Nothing Then Throw New Exception("a step failed", mError)
-        Xunit.Assert.Equal(0, mSteps.Count)
+        Xunit.Assert.Equal(left, mSteps.Count)
     End Sub
 
     ' The text of a message box (Mono's MessageBoxForm).
