@@ -1,6 +1,6 @@
 Imports System.Drawing
 Imports System.IO
-Imports System.web
+Imports System.Web
 Public Class ValidateCode
     Public Shared Sub mValidateCode(ByVal VNum)
         Dim W As Integer = Int(Len(VNum) * 18)
@@ -21,19 +21,19 @@ Public Class ValidateCode
         G.DrawString(VNum, T, SBs, New PointF(2, 4))
 
 
-        Dim OMs2 As New MemoryStream
-        OBmp.Save(OMs2, Drawing.Imaging.ImageFormat.Png)
+        Dim OMs As New MemoryStream
+        OBmp.Save(OMs, Drawing.Imaging.ImageFormat.Png)
 
         HttpContext.Current.Response.ClearContent()
         HttpContext.Current.Response.ContentType = "image/png"
 
-        HttpContext.Current.Response.BinaryWrite(OMs2.ToArray)
+        HttpContext.Current.Response.BinaryWrite(OMs.ToArray)
         G.Dispose()
         OBmp.Dispose()
         T.Dispose()
         SBs.Dispose()
         LGB.Dispose()
-        OMs2.Close()
+        OMs.Close()
         HttpContext.Current.Response.End()
     End Sub
     Public Shared Function RndNum(ByVal VcodeNum) As String
@@ -50,7 +50,7 @@ Public Class ValidateCode
         S = ""
         For i = 1 To CByte(VcodeNum)
             rng.GetBytes(rb)
-            NewChar = VarChar(rb(0) Mod 35)
+            NewChar = VarChar(rb(0) Mod VarChar.Length)
             S = S & NewChar
         Next
         Return S

@@ -34,13 +34,11 @@ Public Class mImage
     End Sub
     Public Sub mInputImage(ByRef mStream As Stream, ByVal mId As String, ByRef errmsg As String)
         Dim bitTarget As New Bitmap(mStream)
-        Dim mgl As New mGlobals
-        Dim mfo As New mFile
-        mFile.mCreatePath(mgl.mGetConfigure("ImagePath"), errmsg)
-        mFile.mCreatePath(mgl.mGetConfigure("SmallImagePath"), errmsg)
+        mFile.mCreatePath(mGlobals.mGetConfigure("ImagePath"), errmsg)
+        mFile.mCreatePath(mGlobals.mGetConfigure("SmallImagePath"), errmsg)
         Dim mPath, mPath1 As String
-        mPath = mgl.mGetConfigure("ImagePath") & mId & ".jpg"
-        mPath1 = mgl.mGetConfigure("SmallImagePath") & mId & ".jpg"
+        mPath = mGlobals.mGetConfigure("ImagePath") & mId & ".jpg"
+        mPath1 = mGlobals.mGetConfigure("SmallImagePath") & mId & ".jpg"
         Dim w As Double = bitTarget.Width
         Dim h As Double = bitTarget.Height
         Dim mThumb As Stream
@@ -55,11 +53,8 @@ Public Class mImage
             bitTarget = New Bitmap(mThumb)
             bitTarget.Save(mPath1)
         Catch ex As Exception
-            errmsg = ex.Message.ToString
-        Finally
-
+            errmsg = ex.Message
         End Try
         bitTarget.Dispose()
-        mfo = Nothing
     End Sub
 End Class

@@ -22,7 +22,6 @@ Public Class mString
     End Sub
     Public Shared Function mFilterImg(ByRef shtml As String) As String
         Dim mWeb As String = mGlobals.mGetConfigure("WebURL")
-        Dim mImgPath As String = mGlobals.mGetConfigure("UserImgPath")
         Dim ImgSrcs As String, ImgSrcAry() As String
         ImgSrcs = mString2.mGetImgSrc(shtml)
         If ImgSrcs <> "" Then

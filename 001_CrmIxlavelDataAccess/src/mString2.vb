@@ -3,7 +3,6 @@ Public Class mString2
 
     Public Shared Function mFilterImg(ByRef shtml As String) As String
         Dim mWeb As String = mGlobals.mGetConfigure("WebURL")
-        Dim mImgPath As String = mGlobals.mGetConfigure("UserImgPath")
         Dim ImgSrcs As String, ImgSrcAry() As String
         ImgSrcs = mGetImgSrc(shtml)
         If ImgSrcs <> "" Then

@@ -30,7 +30,6 @@ Public Class mZip
     ''解压文件
     Public Sub mExtract(ByVal mFilePath As String, ByRef mExtract As ArrayList)
         Dim errmsg As String
-        Dim mFile As New mFile
         mFile.mCreatePath(mFilePath, errmsg)
         For Each ze As C1ZipEntry In m_Zip.Entries
             Dim mName As String
