@@ -33,7 +33,7 @@ Imports System.Windows.Forms
     '''</summary>
     '''<remarks></remarks>
     Dim WithEvents MenuItem2 As CommandBarButton
-    Dim WithEvents MenuItem3 As CommandBarButton
+    Dim WithEvents LoginItem As CommandBarButton
     ''' <summary>
     ''' Declared WithEvents so its Activate event rebuilds the menu.
     ''' </summary>
@@ -42,7 +42,7 @@ Imports System.Windows.Forms
     '''Outlook菜单项
     '''</Summary>
     '''<remarks></remarks>
-    Dim WithEvents MenuItem1 As CommandBarButton
+    Dim WithEvents SendItem As CommandBarButton
 
 #End Region
 
@@ -69,7 +69,7 @@ Imports System.Windows.Forms
     ''' Login handler. After the dialog closes, any mRet other than "-1" counts as a successful
     ''' login.
     ''' </summary>
-    Private Sub MenuItem3_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles MenuItem3.Click
+    Private Sub LoginItem_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles LoginItem.Click
         If Not mCheckOnline() Then
             MessageBox.Show("不能连接上服务器,请检查您的网络是否连接上Internet", "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
@@ -78,7 +78,7 @@ Imports System.Windows.Forms
         frmNew1.ShowDialog()                   '显示窗体'
         If mRet <> "-1" Then
             mIsPass = True
-            MenuItem1.Enabled = True
+            SendItem.Enabled = True
         End If
 
 
@@ -86,7 +86,7 @@ Imports System.Windows.Forms
     ''' <summary>
     ''' Uses only the first selected item.
     ''' </summary>
-    Private Sub MenuItem1_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles MenuItem1.Click
+    Private Sub SendItem_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean) Handles SendItem.Click
         If Not mCheckOnline() Then
             MessageBox.Show("不能连接上服务器,请检查您的网络是否连接上Internet", "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
@@ -208,14 +208,14 @@ Imports System.Windows.Forms
     '''Date:       2005.02.15
     '''******************************************************************************
     Private Sub mCreateMenu()
-        ' Rebuilding reassigns MenuItem1 and MenuItem3, which moves the WithEvents handlers onto
+        ' Rebuilding reassigns SendItem and LoginItem, which moves the WithEvents handlers onto
         ' the new buttons.
         InitMenuBarItems("远程数据管理")
-        MenuItem3 = CreateButton(MenuBarItem, "远程登陆")
-        MenuItem1 = CreateButton(MenuBarItem, "添加到服务器")
+        LoginItem = CreateButton(MenuBarItem, "远程登陆")
+        SendItem = CreateButton(MenuBarItem, "添加到服务器")
         ' New buttons start enabled, so the send item is disabled again until login succeeds.
         If mIsPass = False Then
-            MenuItem1.Enabled = False
+            SendItem.Enabled = False
         End If
         ' Assigning this hooks Activate, which calls this method again on each activation.
         ThisExplorer = ThisApplication.ActiveExplorer

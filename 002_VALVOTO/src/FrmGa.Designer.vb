@@ -22,14 +22,14 @@ Partial Public Class FrmGa
     Friend WithEvents btnCreateGa As System.Windows.Forms.Button
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents errtip As System.Windows.Forms.Label
-    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.EditPanel = New System.Windows.Forms.Panel()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.btnCreateGa = New System.Windows.Forms.Button()
         Me.Panel2 = New System.Windows.Forms.Panel()
         Me.errtip = New System.Windows.Forms.Label()
-        Me.Button3 = New System.Windows.Forms.Button()
+        Me.btnCancel = New System.Windows.Forms.Button()
         Me.Panel1.SuspendLayout()
         Me.Panel2.SuspendLayout()
         Me.SuspendLayout()
@@ -45,7 +45,7 @@ Partial Public Class FrmGa
         '
         'Panel1
         '
-        Me.Panel1.Controls.Add(Me.Button3)
+        Me.Panel1.Controls.Add(Me.btnCancel)
         Me.Panel1.Controls.Add(Me.btnCreateGa)
         Me.Panel1.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Panel1.Location = New System.Drawing.Point(0, 400)
@@ -79,12 +79,12 @@ Partial Public Class FrmGa
         Me.errtip.TabIndex = 0
         Me.errtip.Text = "新建客户反馈   更新信息："
         '
-        'Button3
+        'btnCancel
         '
-        Me.Button3.Location = New System.Drawing.Point(400, 8)
-        Me.Button3.Name = "Button3"
-        Me.Button3.TabIndex = 8
-        Me.Button3.Text = "取消"
+        Me.btnCancel.Location = New System.Drawing.Point(400, 8)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.TabIndex = 8
+        Me.btnCancel.Text = "取消"
         '
         'FrmGa
         '

@@ -35,14 +35,14 @@ Partial Public Class FrmGa
     End Sub
 
     Private Sub btnCreateGa_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateGa.Click
-        Dim vRet As String = ""
-        Dim sNcb As webref1.SaveResult() = Me.sMain.mSave(vRet)
-        ' Server results are shown only when mSave leaves vRet empty. If mSave returns Nothing
-        ' with an empty vRet, nothing is shown.
-        If Not sNcb Is Nothing AndAlso vRet = "" Then
-            Dim sNcb1 As webref1.SaveResult
-            For Each sNcb1 In sNcb
-                If sNcb1.success Then
+        Dim sErr As String = ""
+        Dim rss As webref1.SaveResult() = Me.sMain.mSave(sErr)
+        ' Server results are shown only when mSave leaves sErr empty. If mSave returns Nothing
+        ' with an empty sErr, nothing is shown.
+        If Not rss Is Nothing AndAlso sErr = "" Then
+            Dim rs As webref1.SaveResult
+            For Each rs In rss
+                If rs.success Then
                     ' Text is appended to the label's existing text, so repeated clicks add to
                     ' earlier messages.
                     errtip.Text = errtip.Text & "远程更新成功!!"
@@ -50,19 +50,19 @@ Partial Public Class FrmGa
                     CType(Me.ParentForm, FrmInput).mClose()
                 Else
                     errtip.Text = errtip.Text & "远程更新失败!!!"
-                    If Not sNcb1.errors Is Nothing Then
+                    If Not rs.errors Is Nothing Then
                         errtip.Text = errtip.Text & "错误原因:"
-                        Dim ssNcb As webref1.Errors
-                        For Each ssNcb In sNcb1.errors
-                            errtip.Text = errtip.Text & ssNcb.message
+                        Dim re As webref1.Errors
+                        For Each re In rs.errors
+                            errtip.Text = errtip.Text & re.message
                         Next
                     End If
                 End If
 
             Next
         Else
-            If Not vRet = "" Then
-                MessageBox.Show("输入数据不合理！！" & vbCrLf & vRet, "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If Not sErr = "" Then
+                MessageBox.Show("输入数据不合理！！" & vbCrLf & sErr, "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
 
         End If
@@ -71,7 +71,7 @@ Partial Public Class FrmGa
     End Sub
 
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         CType(Me.ParentForm, FrmInput).mClose()
     End Sub
 End Class

@@ -19,8 +19,8 @@ Partial Class FrmLxr
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents errtip As System.Windows.Forms.Label
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
-    Friend WithEvents Button3 As System.Windows.Forms.Button
-    Friend WithEvents btnCreateGa As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents btnCreateLxr As System.Windows.Forms.Button
     'NOTE: 以下过程是 Windows 窗体设计器所必需的
     '可以使用 Windows 窗体设计器修改它。  
     '不要使用代码编辑器修改它。
@@ -30,8 +30,8 @@ Partial Class FrmLxr
         Me.Panel2 = New System.Windows.Forms.Panel
         Me.errtip = New System.Windows.Forms.Label
         Me.Panel1 = New System.Windows.Forms.Panel
-        Me.Button3 = New System.Windows.Forms.Button
-        Me.btnCreateGa = New System.Windows.Forms.Button
+        Me.btnCancel = New System.Windows.Forms.Button
+        Me.btnCreateLxr = New System.Windows.Forms.Button
         Me.Panel2.SuspendLayout()
         Me.Panel1.SuspendLayout()
         Me.SuspendLayout()
@@ -65,28 +65,28 @@ Partial Class FrmLxr
         '
         'Panel1
         '
-        Me.Panel1.Controls.Add(Me.Button3)
-        Me.Panel1.Controls.Add(Me.btnCreateGa)
+        Me.Panel1.Controls.Add(Me.btnCancel)
+        Me.Panel1.Controls.Add(Me.btnCreateLxr)
         Me.Panel1.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Panel1.Location = New System.Drawing.Point(0, 384)
         Me.Panel1.Name = "Panel1"
         Me.Panel1.Size = New System.Drawing.Size(440, 32)
         Me.Panel1.TabIndex = 11
         '
-        'Button3
+        'btnCancel
         '
-        Me.Button3.Location = New System.Drawing.Point(400, 8)
-        Me.Button3.Name = "Button3"
-        Me.Button3.TabIndex = 8
-        Me.Button3.Text = "取消"
+        Me.btnCancel.Location = New System.Drawing.Point(400, 8)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.TabIndex = 8
+        Me.btnCancel.Text = "取消"
         '
-        'btnCreateGa
+        'btnCreateLxr
         '
-        Me.btnCreateGa.Location = New System.Drawing.Point(272, 8)
-        Me.btnCreateGa.Name = "btnCreateGa"
-        Me.btnCreateGa.Size = New System.Drawing.Size(104, 23)
-        Me.btnCreateGa.TabIndex = 7
-        Me.btnCreateGa.Text = "创建联系人"
+        Me.btnCreateLxr.Location = New System.Drawing.Point(272, 8)
+        Me.btnCreateLxr.Name = "btnCreateLxr"
+        Me.btnCreateLxr.Size = New System.Drawing.Size(104, 23)
+        Me.btnCreateLxr.TabIndex = 7
+        Me.btnCreateLxr.Text = "创建联系人"
         '
         'FrmLxr
         '

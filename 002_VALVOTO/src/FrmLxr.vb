@@ -13,7 +13,7 @@ Public Class FrmLxr
 
 #End Region
     Private sMain As clsMain
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' The hosting form must be an FrmInput, or the cast throws.
         CType(Me.ParentForm, FrmInput).mClose()
     End Sub
@@ -23,7 +23,7 @@ Public Class FrmLxr
         ' A positive current id switches to edit mode; isNew and mUpdateID are set before
         ' mCreateMain runs.
         If mInt(mCurLxrID) > 0 Then
-            btnCreateGa.Text = "编辑联系人"
+            btnCreateLxr.Text = "编辑联系人"
             sMain.isNew = False
             sMain.mUpdateID = mCurLxrID
         End If
@@ -79,13 +79,13 @@ Public Class FrmLxr
         End If
     End Sub
 
-    Private Sub btnCreateGa_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateGa.Click
+    Private Sub btnCreateLxr_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreateLxr.Click
         Dim sErr As String = ""
-        Dim rss As WebRef1.SaveResult() = sMain.mSave(sErr)
+        Dim rss As webref1.SaveResult() = sMain.mSave(sErr)
         ' Success handling needs both a result array and an empty error string; a Nothing result
         ' with no error text shows nothing.
         If Not rss Is Nothing AndAlso sErr = "" Then
-            For Each rs As WebRef1.SaveResult In rss
+            For Each rs As webref1.SaveResult In rss
                 If rs.success Then
                     ' Messages are appended to errtip, so repeated saves pile up after the header
                     ' text.
@@ -100,7 +100,7 @@ Public Class FrmLxr
                     errtip.Text &= "远程更新失败!!!"
                     If Not rs.errors Is Nothing Then
                         errtip.Text &= "错误原因:"
-                        For Each re As WebRef1.Errors In rs.errors
+                        For Each re As webref1.Errors In rs.errors
                             errtip.Text &= re.message
                         Next
                     End If

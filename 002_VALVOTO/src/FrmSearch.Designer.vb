@@ -23,7 +23,7 @@ Partial Class FrmSearch
     Friend WithEvents txtEmail As System.Windows.Forms.TextBox
     Friend WithEvents btnCreate As System.Windows.Forms.Button
     Friend WithEvents btnNext As System.Windows.Forms.Button
-    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents DataGrid1 As System.Windows.Forms.DataGrid
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
@@ -33,7 +33,7 @@ Partial Class FrmSearch
         Me.Label2 = New System.Windows.Forms.Label
         Me.btnCreate = New System.Windows.Forms.Button
         Me.btnNext = New System.Windows.Forms.Button
-        Me.Button3 = New System.Windows.Forms.Button
+        Me.btnCancel = New System.Windows.Forms.Button
         Me.Label3 = New System.Windows.Forms.Label
         Me.DataGrid1 = New System.Windows.Forms.DataGrid
         CType(Me.DataGrid1, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -89,12 +89,12 @@ Partial Class FrmSearch
         Me.btnNext.TabIndex = 6
         Me.btnNext.Text = "在选中的联系人上创建客户反馈"
         '
-        'Button3
+        'btnCancel
         '
-        Me.Button3.Location = New System.Drawing.Point(416, 320)
-        Me.Button3.Name = "Button3"
-        Me.Button3.TabIndex = 7
-        Me.Button3.Text = "取消"
+        Me.btnCancel.Location = New System.Drawing.Point(416, 320)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.TabIndex = 7
+        Me.btnCancel.Text = "取消"
         '
         'Label3
         '
@@ -119,7 +119,7 @@ Partial Class FrmSearch
         '
         Me.Controls.Add(Me.DataGrid1)
         Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.Button3)
+        Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnNext)
         Me.Controls.Add(Me.btnCreate)
         Me.Controls.Add(Me.Label2)

@@ -148,7 +148,7 @@ Public Class FrmSearch
         DirectCast(Me.ParentForm, FrmInput).mOpen("3")
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         DirectCast(Me.ParentForm, FrmInput).mClose()
     End Sub
 

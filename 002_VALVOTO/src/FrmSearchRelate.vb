@@ -56,7 +56,7 @@ Public Class FrmSearchRelate
     End Sub
     Private Sub FillData()
         Dim style As New DataGridTableStyle()  '表的风格
-        Dim boolcol As DataGridTextBoxColumn '列的风格
+        Dim mColStyle As DataGridTextBoxColumn '列的风格
         Dim j As Integer
         mGetWs()
         If searchds Is Nothing = False Then
@@ -83,19 +83,19 @@ Public Class FrmSearchRelate
 
         '在DataGrid上显示数据的类型
         style.MappingName = "result"
-        boolcol = New DataGridTextBoxColumn()
-        boolcol.HeaderText = "记录ID"
+        mColStyle = New DataGridTextBoxColumn()
+        mColStyle.HeaderText = "记录ID"
 
-        boolcol.MappingName = "id"
+        mColStyle.MappingName = "id"
 
-        style.GridColumnStyles.Add(boolcol)
+        style.GridColumnStyles.Add(mColStyle)
 
         If IsNothing(fieldstr) = False Then
             For j = 0 To fieldstr.Length - 1
-                boolcol = New DataGridTextBoxColumn()
-                boolcol.HeaderText = showstr(j)
-                boolcol.MappingName = fieldstr(j)
-                style.GridColumnStyles.Add(boolcol)
+                mColStyle = New DataGridTextBoxColumn()
+                mColStyle.HeaderText = showstr(j)
+                mColStyle.MappingName = fieldstr(j)
+                style.GridColumnStyles.Add(mColStyle)
             Next
         End If
 
@@ -171,7 +171,7 @@ Public Class FrmSearchRelate
 
     End Sub
 
-    Private Sub btnCanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCanel.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 End Class

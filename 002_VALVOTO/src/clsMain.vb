@@ -123,7 +123,7 @@ Public Class clsMain
         mlb.Left = mw
         HostControl.Controls.Add(mlb)
     End Sub
-    Private Sub mCreateZd2(ByVal mfield As webref1.Field)
+    Private Sub mCreateHiddenZd(ByVal mfield As webref1.Field)
         Dim mt As Con
         Dim mtextbox As New System.Windows.Forms.TextBox
         mtextbox.Visible = False
@@ -544,7 +544,7 @@ Public Class clsMain
                         b1 = b
                         fs1 = b1.Split(",")
                     Else
-                        mCreateZd2(sz)
+                        mCreateHiddenZd(sz)
                     End If
                 Next
                 mCreateZd(fszd, m)

@@ -16,19 +16,19 @@ Public Class clsOutLook
         Dim onamespace As Microsoft.Office.Interop.Outlook.NameSpace
         Dim oFolder As MAPIFolder
         Dim oItems As Items
-        Dim oConcat As ContactItem
+        Dim oContact As ContactItem
         onamespace = oApp.GetNamespace("MAPI")
         oFolder = onamespace.GetDefaultFolder(Microsoft.Office.Interop.Outlook.OlDefaultFolders.olFolderContacts)
         oItems = oFolder.Items
-        oConcat = oItems.GetFirst
-        Do Until oConcat Is Nothing
-            If mTrim(sEmail).ToLower = LCase(oConcat.Email1Address) Or _
-            mTrim(sEmail).ToLower = LCase(oConcat.Email2Address) Or _
-            mTrim(sEmail).ToLower = LCase(oConcat.Email3Address) Then
-                mCurOct = oConcat
+        oContact = oItems.GetFirst
+        Do Until oContact Is Nothing
+            If mTrim(sEmail).ToLower = LCase(oContact.Email1Address) Or _
+            mTrim(sEmail).ToLower = LCase(oContact.Email2Address) Or _
+            mTrim(sEmail).ToLower = LCase(oContact.Email3Address) Then
+                mCurOct = oContact
                 Exit Do
             End If
-            oConcat = oItems.GetNext
+            oContact = oItems.GetNext
         Loop
         oItems = Nothing
     End Sub

@@ -5,7 +5,7 @@ Partial Class FrmSearchRelate
     Friend WithEvents BtnSearch As System.Windows.Forms.Button
     Friend WithEvents label1 As System.Windows.Forms.Label
     Friend WithEvents BtnSelect As System.Windows.Forms.Button
-    Friend WithEvents btnCanel As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents DataGrid1 As System.Windows.Forms.DataGrid
     Friend WithEvents txtKey As System.Windows.Forms.TextBox
 
@@ -32,7 +32,7 @@ Partial Class FrmSearchRelate
         Me.label1 = New System.Windows.Forms.Label
         Me.txtKey = New System.Windows.Forms.TextBox
         Me.BtnSelect = New System.Windows.Forms.Button
-        Me.btnCanel = New System.Windows.Forms.Button
+        Me.btnCancel = New System.Windows.Forms.Button
         Me.DataGrid1 = New System.Windows.Forms.DataGrid
         CType(Me.DataGrid1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -76,12 +76,12 @@ Partial Class FrmSearchRelate
         Me.BtnSelect.TabIndex = 16
         Me.BtnSelect.Text = "选择"
         '
-        'btnCanel
+        'btnCancel
         '
-        Me.btnCanel.Location = New System.Drawing.Point(296, 288)
-        Me.btnCanel.Name = "btnCanel"
-        Me.btnCanel.TabIndex = 17
-        Me.btnCanel.Text = "取消"
+        Me.btnCancel.Location = New System.Drawing.Point(296, 288)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.TabIndex = 17
+        Me.btnCancel.Text = "取消"
         '
         'DataGrid1
         '
@@ -100,7 +100,7 @@ Partial Class FrmSearchRelate
         Me.ClientSize = New System.Drawing.Size(520, 317)
         Me.ControlBox = False
         Me.Controls.Add(Me.DataGrid1)
-        Me.Controls.Add(Me.btnCanel)
+        Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.BtnSelect)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.BtnSearch)
