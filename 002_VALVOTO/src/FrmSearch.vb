@@ -105,14 +105,12 @@ Public Class FrmSearch
     Private Sub mGetLxrID()
         Dim mDtb As DataTable
         Dim mRow As DataRow
-        Dim i As Int32
 
         If Not IsNothing(GlobalFunction.searchds) Then
             If GlobalFunction.searchds.Tables("result").Rows.Count > 0 Then
                 '获得所选中行对应的联系人ID
-                i = DataGrid1.CurrentRowIndex
                 ' Reads column 0, which holds the id only while the id column style stays first.
-                mcurID = Crm_Ixlavel.DataAccess.mString.mTrim(DataGrid1.Item(i, 0))
+                mcurID = Crm_Ixlavel.DataAccess.mString.mTrim(DataGrid1.Item(DataGrid1.CurrentRowIndex, 0))
                 mDtb = GlobalFunction.searchds.Tables("result")
                 For Each mRow In mDtb.Rows
                     If mRow("id") = mcurID Then

@@ -114,14 +114,12 @@ Public Class FrmSearchRelate
     End Sub
 
     Private Sub BtnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSelect.Click
-        Dim currowcount As Integer
         Dim atable As DataTable
         Dim arow As DataRow
         Dim calling As String
 
         If IsNothing(searchds) = False AndAlso DataGrid1.CurrentRowIndex >= 0 Then
-            currowcount = DataGrid1.CurrentRowIndex
-            mcurID = mTrim(DataGrid1.Item(currowcount, 0))
+            mcurID = mTrim(DataGrid1.Item(DataGrid1.CurrentRowIndex, 0))
             mrefield = Nothing
             mrevalue = Nothing
             atable = searchds.Tables("result")

@@ -109,15 +109,13 @@ Public Class clsMain
     Private Sub CreateSign(ByVal s As webref1.Field, ByVal length As Integer, ByVal mw As Integer)
         Dim strA() As String = s.editLocation.Split(",")
         Dim mlb As New System.Windows.Forms.Label
-        Dim m As String
         If strA(2).IndexOf(".") <> -1 Then Exit Sub
         If s.ismust Then
             mlb.ForeColor = Color.Red
         End If
-        m = m + s.label & "："
         mlb.TextAlign = ContentAlignment.MiddleRight
         mlb.Top = mheight
-        mlb.Text = m
+        mlb.Text = s.label & "："
         mlb.Height = 30
         mlb.Width = 150
         mlb.Left = mw
@@ -169,7 +167,6 @@ Public Class clsMain
         Dim left As Integer = 50
         For i = 0 To length - 1
             fszd = mfield(i)
-            mreg = ""
             mreg = mGetReg(fszd)
             mxsobject = Nothing
             mfindrelate = Nothing
@@ -309,7 +306,6 @@ Public Class clsMain
         mzd.Text = mc
         mzd.Left = 0
         mzd.Top = mheight
-        mzd.Text = mc
         HostControl.Controls.Add(mzd)
     End Sub
     Private Function mCreate() As webref1.SaveResult()
@@ -374,7 +370,7 @@ Public Class clsMain
     Private Sub mLoadData()
         Call GlobalFunction.mGetWs()
         Dim ds As DataSet = GlobalFunction.ws.query("select * from " & mTableName & " where id=" & mUpdateID)
-        Dim dt As DataTable, dr As DataRow, i As Integer
+        Dim dt As DataTable, dr As DataRow
         If Not IsNothing(ds) Then
             dt = ds.Tables("result")
             For Each dr In dt.Rows
@@ -467,7 +463,6 @@ Public Class clsMain
             End If
 
         End If
-        Exit Function
     End Function
     Private Sub mInit()
         Call GlobalFunction.mGetWs()
@@ -488,10 +483,8 @@ Public Class clsMain
         Dim fszd(10) As webref1.Field
         Dim v_area As String
         Dim m As Integer
-        Dim b, l As String
-        Dim b1 As String
         Dim fs(), fs1() As String
-        Dim fszd1(), show() As String
+        Dim show() As String
         mheight = 0
 
         mInit()
@@ -502,16 +495,13 @@ Public Class clsMain
                 If sz.edit_visibility Then
                     If mzdA Is Nothing Then
                         ReDim mzdA(0)
-                        ReDim fszd1(0)
                         ReDim show(0)
                     Else
-                        ReDim Preserve fszd1(mzdA.Length)
                         ReDim Preserve show(mzdA.Length)
                         ReDim Preserve mzdA(mzdA.Length)
                     End If
                     mzdA(mzdA.Length - 1) = sz
-                    fszd1(mzdA.Length - 1) = CStr(sz.view_visibility)
-                    show(mzdA.Length - 1) = CStr(sz.editLocation)
+                    show(mzdA.Length - 1) = sz.editLocation
                 End If
             Next
             If Not IsNothing(mzdA) Then
@@ -519,9 +509,7 @@ Public Class clsMain
                 fs1 = ",,".Split(",")
                 For Each sz As webref1.Field In mzdA
                     If sz.view_visibility Then
-                        b = sz.editLocation
-                        b1 = b
-                        fs = b1.Split(",")
+                        fs = sz.editLocation.Split(",")
                         If fs(1) <> fs1(1) Or fs(0) <> fs1(0) Then
                             If fs1(1) <> "" Then
                                 mCreateZd(fszd, m)
@@ -531,18 +519,14 @@ Public Class clsMain
                         If v_area <> sz.areaName Then
                             If v_area <> "" Then
                                 mheight = mheight + 30
-                                l = sz.areaName
-                            Else
-                                l = sz.areaName
                             End If
                             v_area = sz.areaName
-                            mCreateArea(l)
+                            mCreateArea(v_area)
                         End If
                         fszd(m) = sz
 
                         m = m + 1
-                        b1 = b
-                        fs1 = b1.Split(",")
+                        fs1 = fs
                     Else
                         mCreateHiddenZd(sz)
                     End If
