@@ -5,12 +5,12 @@ Imports System.Net
 Imports Crm_Ixlavel.DataAccess
 Imports Xunit
 
-' Part 001: the library's jobs L1-L7. L1 and L2 go through the example site, served by the
-' test command on 127.0.0.1:8080.
+' The library's helpers. The verification code and the image store go through the example site,
+' served by the test command on 127.0.0.1:8080.
 Public Class DataAccessTests
     Private Const Site As String = "http://127.0.0.1:8080/example.axd"
 
-    <Fact> Public Sub L1_VerificationCodeIsDrawnIntoThePngResponse()
+    <Fact> Public Sub VerificationCodeIsDrawnIntoThePngResponse()
         Dim code As String = ValidateCode.RndNum(6)
         Assert.Matches("^[0-9A-Z]{6}$", code)
         Dim data() As Byte = New WebClient().DownloadData(Site & "?do=code")
@@ -30,7 +30,7 @@ Public Class DataAccessTests
         End Using
     End Sub
 
-    <Fact> Public Sub L2_UploadedImageIsStoredFullAndHalfAndShownBack()
+    <Fact> Public Sub UploadedImageIsStoredFullAndHalfAndShownBack()
         Dim ms As New MemoryStream
         Using bmp As New Bitmap(80, 40)
             bmp.Save(ms, Imaging.ImageFormat.Png)
@@ -49,7 +49,7 @@ Public Class DataAccessTests
         End Using
     End Sub
 
-    <Fact> Public Sub L3_DisplayFormatting()
+    <Fact> Public Sub DisplayFormatting()
         Assert.Equal("ab", mString.mTrim(" a'b "))
         Assert.Equal("a'b", mString.mTrim1(" a'b "))
         Assert.Equal("", mString.mTrim(DBNull.Value))
@@ -69,7 +69,7 @@ Public Class DataAccessTests
         Assert.Equal("0x" & String.Concat(System.Security.Cryptography.SHA1.Create().ComputeHash(System.Text.Encoding.Unicode.GetBytes("abc")).Select(Function(b) b.ToString("X2"))), mString.mCode(" ab'c"))
     End Sub
 
-    <Fact> Public Sub L4_InputChecks()
+    <Fact> Public Sub InputChecks()
         Assert.Equal(12.5D, mString.mInt("12.5"))
         Assert.Equal(0D, mString.mInt("x"))
         Assert.True(mString.mCheckInt("12"))
@@ -85,7 +85,7 @@ Public Class DataAccessTests
         Assert.Equal("a@b.com,c.d@e.org", mString2.mGetEmail("to a@b.com, x, c.d@e.org"))
     End Sub
 
-    <Fact> Public Sub L5_CommaListsKeepEachItemOnce()
+    <Fact> Public Sub CommaListsKeepEachItemOnce()
         Dim s As String = "a,b"
         mString.mMerge(s, "b,c,a,d")
         Assert.Equal("a,b,c,d", s)
@@ -97,7 +97,7 @@ Public Class DataAccessTests
         Assert.Equal("a,b", mString2.mReRange(",a,,b,"))
     End Sub
 
-    <Fact> Public Sub L6_HtmlAndText()
+    <Fact> Public Sub HtmlAndText()
         Dim html As String = "<img src=""pic/a.jpg""><img src='/b.png'><img src=""http://o.cn/c.gif"">"
         Assert.Equal("pic/a.jpg,/b.png,http://o.cn/c.gif", mString2.mGetImgSrc(html))
         Dim h1 As String = html, h2 As String = html
@@ -124,7 +124,7 @@ Public Class DataAccessTests
         Return d
     End Function
 
-    <Fact> Public Sub L7_ZipCreateOpenAndExtract()
+    <Fact> Public Sub ZipCreateOpenAndExtract()
         Dim d As String = TempDir()
         File.WriteAllText(d & "a.txt", "hello")
         File.WriteAllText(d & "b.txt", "world")
@@ -148,7 +148,7 @@ Public Class DataAccessTests
         Assert.Equal("无效文件", errmsg)
     End Sub
 
-    <Fact> Public Sub L7_ExtractKeepsEntriesInsideTheTargetFolder()
+    <Fact> Public Sub ExtractKeepsEntriesInsideTheTargetFolder()
         Dim d As String = TempDir()
         Using a As ZipArchive = ZipFile.Open(d & "evil.zip", ZipArchiveMode.Create)
             For Each name As String In New String() {"../evil.txt", "sub/ok.txt"}

@@ -6,8 +6,8 @@ Imports Microsoft.Office.Interop.Outlook
 Imports _VALVOTO
 Imports Xunit
 
-' Part 002: the add-in's jobs A1-A7, loaded by the Outlook stand-in as Outlook loads it, against
-' the CRM server stand-in that the test command starts.
+' The add-in, loaded by the Outlook stand-in as Outlook loads it, against the CRM server stand-in
+' that the test command starts.
 Public Class AddinTests
     Implements IDisposable
 
@@ -91,7 +91,7 @@ Public Class AddinTests
         Return GlobalFunction.ws.query(sql).Tables("result").Rows(0)
     End Function
 
-    <Fact> Public Sub A1_MenuIsBuiltRebuiltOnActivationAndRemovedOnDisconnection()
+    <Fact> Public Sub MenuIsBuiltRebuiltOnActivationAndRemovedOnDisconnection()
         Start()
         Assert.Single(Popups())
         Assert.Equal("远程登陆", MenuItem(1).Caption)
@@ -108,7 +108,7 @@ Public Class AddinTests
         Assert.Empty(Popups())
     End Sub
 
-    <Fact> Public Sub A1_UnresolvableServerIsReportedOnce()
+    <Fact> Public Sub UnresolvableServerIsReportedOnce()
         GlobalFunction.mServerName = "crm-host.invalid"
         Dim text As String = Nothing
         Dim u As Ui = Ui.Answer(Sub(f)
@@ -122,7 +122,7 @@ Public Class AddinTests
         Assert.StartsWith("不能连接上服务器", text)
     End Sub
 
-    <Fact> Public Sub A2_LoginEnablesAddToServerAndAWrongPasswordIsRefused()
+    <Fact> Public Sub LoginEnablesAddToServerAndAWrongPasswordIsRefused()
         Start()
         Dim text As String = Nothing
         Login("admin", "wrong", Sub(f)
@@ -136,7 +136,7 @@ Public Class AddinTests
         Assert.Equal("王经理", GlobalFunction.CurUserInfo.userInfo.userFullName)
     End Sub
 
-    <Fact> Public Sub A3_SearchShowsTheSenderAndFindsItsContact()
+    <Fact> Public Sub SearchShowsTheSenderAndFindsItsContact()
         AddToServer(0, Sub(f)
                            Dim s As FrmSearch = CType(f.Controls(0), FrmSearch)
                            Assert.Equal("zhangwei@example.com", s.txtEmail.Text)
@@ -164,7 +164,7 @@ Public Class AddinTests
         Assert.Null(GlobalFunction.mCurOct)
     End Sub
 
-    <Fact> Public Sub A4_NewContactIsFilledFromTheMailAndOutlookContactAndCreated()
+    <Fact> Public Sub NewContactIsFilledFromTheMailAndOutlookContactAndCreated()
         AddToServer(1, Sub(f)
                            Dim s As FrmSearch = Search(f)
                            Assert.Equal("创建新联系人", s.btnCreate.Text)
@@ -184,7 +184,7 @@ Public Class AddinTests
         Assert.Equal("1", r("crm_sryid").ToString())
     End Sub
 
-    <Fact> Public Sub A4_FoundContactIsLoadedAndUpdated()
+    <Fact> Public Sub FoundContactIsLoadedAndUpdated()
         AddToServer(0, Sub(f)
                            Search(f).btnCreate.PerformClick()
                            Dim l As FrmLxr = CType(f.Controls(0), FrmLxr)
@@ -200,7 +200,7 @@ Public Class AddinTests
         Assert.Equal("北京华光科技有限公司", r("crm_account"))
     End Sub
 
-    <Fact> Public Sub A5_FeedbackOnTheFoundContactIsCreatedAndClosesTheDialog()
+    <Fact> Public Sub FeedbackOnTheFoundContactIsCreatedAndClosesTheDialog()
         AddToServer(0, Sub(f)
                            Search(f).btnNext.PerformClick()
                            CType(f.Controls(0), FrmGa).btnCreateGa.PerformClick()
@@ -225,7 +225,7 @@ Public Class AddinTests
                End Sub
     End Function
 
-    <Fact> Public Sub A6_LookupsFillTheIdAndNameFields()
+    <Fact> Public Sub LookupsFillTheIdAndNameFields()
         Dim host As New Panel With {.Dock = DockStyle.Fill}
         Dim form As New Form
         form.Controls.Add(host)
@@ -302,7 +302,7 @@ Public Class AddinTests
         Return item
     End Function
 
-    <Fact> Public Sub A7_XmlFilesRoundTrip()
+    <Fact> Public Sub XmlFilesRoundTrip()
         Dim d As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & "/"
         Directory.CreateDirectory(d)
         Dim longText As String = New String("长"c, 600)
@@ -320,8 +320,8 @@ Public Class AddinTests
         Dim ds As New DataSet
         ds.Tables.Add("t").Columns.Add("name")
         ds.Tables("t").Rows.Add("甲")
-        mXml.WriteXmlToFile(ds, "a7_test")
-        Assert.Equal("甲", mXml.ReadXmlToDataSet("a7_test").Tables("t").Rows(0)("name"))
-        Assert.Null(mXml.ReadXmlToDataSet("a7_missing"))
+        mXml.WriteXmlToFile(ds, "dataset_test")
+        Assert.Equal("甲", mXml.ReadXmlToDataSet("dataset_test").Tables("t").Rows(0)("name"))
+        Assert.Null(mXml.ReadXmlToDataSet("dataset_missing"))
     End Sub
 End Class
